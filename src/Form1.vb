@@ -37,10 +37,9 @@ Public Class Form1
             Application.DoEvents()
             DropPath.Add(Com(i))
         Next i
-        ' Without arguments the form closes at once and nothing is deleted.
+        ' Without arguments the window stays open, waiting for paths dropped on it.
         If DropPath.Count = 0 Then
             DropPath = Nothing
-            Close()
         Else
             ThreadDetect = New Thread(AddressOf Detect)
             ' Start time for the elapsed seconds traced at the end of Deletion.

@@ -33,4 +33,47 @@ Public Class ShredTests
         Assert.All(bytes, Sub(b) Assert.Equal(0, b))
         Directory.Delete(root, True)
     End Sub
+
+    <Fact>
+    Public Sub StartWithoutArgumentsStaysOpen()
+        Dim p As Process = StartDustBox("")
+        Try
+            Assert.False(p.WaitForExit(3000))
+        Finally
+            If Not p.HasExited Then p.Kill()
+        End Try
+    End Sub
+
+    ' Never shown, so Form1_Load never reads the test runner's command line.
+    Private Class DropForm
+        Inherits Form1
+
+        Public Function DragIn(ByVal data As IDataObject) As DragDropEffects
+            Dim e As New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+            OnDragEnter(e)
+            Return e.Effect
+        End Function
+
+        Public Sub Drop(ByVal data As IDataObject)
+            OnDragDrop(New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DroppedPathsAreDeleted()
+        Dim root As String = NewTargets()
+        Dim targets() As String = {Path.Combine(root, "dir"), Path.Combine(root, "c.txt")}
+        Dim files As New DataObject(DataFormats.FileDrop, targets)
+        Dim f As New DropForm
+        Assert.Equal(DragDropEffects.None, f.DragIn(New DataObject(DataFormats.Text, "text")))
+        Assert.Equal(DragDropEffects.Copy, f.DragIn(files))
+
+        f.Drop(files)
+        Dim deadline As Date = Date.Now.AddSeconds(30)
+        While Directory.GetFileSystemEntries(root).Length > 0 AndAlso Date.Now < deadline
+            Thread.Sleep(100)
+        End While
+        Assert.Empty(Directory.GetFileSystemEntries(root))
+        Directory.Delete(root)
+    End Sub
 End Class
