@@ -119,19 +119,22 @@ Public Class Form1
 
             Trace.WriteLine("削除フォルダ　" & DeleteFolder.Count.ToString)
             Trace.WriteLine("削除ファイル　" & DeleteFile.Count.ToString)
-            With Label3
-                .Text = DeleteFolder.Count.ToString
-            End With
-            With Label4
-                .Text = DeleteFile.Count.ToString
-            End With
-            With Progress1
-                .Minimum = 0
-                ' One step for each file and folder. For example, 3 folders and 10 files give a
-                ' maximum of 13.
-                .Maximum = DeleteFolder.Count + DeleteFile.Count
-                .Value = 0
-            End With
+            ' The controls are changed on the UI thread, without waiting for it.
+            BeginInvoke(New MethodInvoker(Sub()
+                With Label3
+                    .Text = DeleteFolder.Count.ToString
+                End With
+                With Label4
+                    .Text = DeleteFile.Count.ToString
+                End With
+                With Progress1
+                    .Minimum = 0
+                    ' One step for each file and folder. For example, 3 folders and 10 files give a
+                    ' maximum of 13.
+                    .Maximum = DeleteFolder.Count + DeleteFile.Count
+                    .Value = 0
+                End With
+            End Sub))
             ThreadDelete = New Thread(AddressOf Deletion)
             With ThreadDelete
                 .Name = "ThreadDelete"
@@ -140,7 +143,7 @@ Public Class Form1
         Catch ex As Exception
             Trace.WriteLine("Detect Error " & ex.Message)
             MessageBox.Show("削除登録エラー " & ex.Message, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Close()
+            BeginInvoke(New MethodInvoker(AddressOf Close))
         End Try
     End Sub
 
@@ -226,11 +229,16 @@ Public Class Form1
 
                 Dim f As New FileInfo(FilePath)
                 f.Delete()
-                Label4.Text = i.ToString & "/" & DeleteFile.Count.ToString
+                ' The count is taken here, and the controls are changed on the UI thread without
+                ' waiting for it.
+                Dim t As String = i.ToString & "/" & DeleteFile.Count.ToString
+                BeginInvoke(New MethodInvoker(Sub()
+                    Label4.Text = t
+                    With Progress1
+                        .Value += 1
+                    End With
+                End Sub))
                 i += 1
-                With Progress1
-                    .Value += 1
-                End With
             Catch ex As Exception
                 Trace.WriteLine("DeleteFile Error " & ex.Message)
                 MessageBox.Show("ファイル削除エラー " & ex.Message, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -248,15 +256,18 @@ Public Class Form1
                 ' Delete(True) on a parent already removed its children, so Exists skips them
                 ' while the count and bar still advance.
                 If d.Exists Then d.Delete(True)
-                Label3.Text = i.ToString & "/" & DeleteFolder.Count.ToString
+                Dim t As String = i.ToString & "/" & DeleteFolder.Count.ToString
+                BeginInvoke(New MethodInvoker(Sub()
+                    Label3.Text = t
+                    With Progress1
+                        .Value += 1
+                    End With
+                End Sub))
                 i += 1
-                With Progress1
-                    .Value += 1
-                End With
             Catch ex As Exception
                 MessageBox.Show("フォルダ削除エラー " & ex.Message, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Trace.WriteLine("DeleteFolder Error " & ex.Message)
-                Close()
+                BeginInvoke(New MethodInvoker(AddressOf Close))
                 Exit Sub
             End Try
             Thread.Sleep(10)
@@ -264,6 +275,7 @@ Public Class Form1
 
         ' Fix truncates, so 2500 ms shows as 2.
         Trace.WriteLine("処理時間　" & Fix((Environment.TickCount - Ti) / 1000).ToString)
-        Close()
+        ' Closed on the UI thread, which this thread does not wait for.
+        BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 End Class

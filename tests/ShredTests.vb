@@ -44,9 +44,20 @@ Public Class ShredTests
         End Try
     End Sub
 
-    ' Never shown, so Form1_Load never reads the test runner's command line.
+    ' Never shown, and its Load does nothing, so Form1_Load never reads the test runner's command line.
     Private Class DropForm
         Inherits Form1
+
+        ' Gives the form and its controls their handles, as showing it would.
+        Public Sub New()
+            CreateHandle()
+            For Each c As Control In Controls
+                Dim h As IntPtr = c.Handle
+            Next
+        End Sub
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        End Sub
 
         Public Function DragIn(ByVal data As IDataObject) As DragDropEffects
             Dim e As New DragEventArgs(data, 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
@@ -61,6 +72,8 @@ Public Class ShredTests
 
     <Fact>
     Public Sub DroppedPathsAreDeleted()
+        ' Makes a change to a control from a worker thread throw.
+        Control.CheckForIllegalCrossThreadCalls = True
         Dim root As String = NewTargets()
         Dim targets() As String = {Path.Combine(root, "dir"), Path.Combine(root, "c.txt")}
         Dim files As New DataObject(DataFormats.FileDrop, targets)
@@ -70,10 +83,13 @@ Public Class ShredTests
 
         f.Drop(files)
         Dim deadline As Date = Date.Now.AddSeconds(30)
-        While Directory.GetFileSystemEntries(root).Length > 0 AndAlso Date.Now < deadline
+        While (Directory.GetFileSystemEntries(root).Length > 0 OrElse Not f.IsDisposed) AndAlso Date.Now < deadline
+            Application.DoEvents()
             Thread.Sleep(100)
         End While
         Assert.Empty(Directory.GetFileSystemEntries(root))
+        ' Closed when done.
+        Assert.True(f.IsDisposed)
         Directory.Delete(root)
     End Sub
 End Class
