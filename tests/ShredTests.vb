@@ -82,6 +82,7 @@ Public Class ShredTests
         Assert.Equal(DragDropEffects.Copy, f.DragIn(files))
 
         f.Drop(files)
+        Assert.Equal(DragDropEffects.None, f.DragIn(files))
         Dim deadline As Date = Date.Now.AddSeconds(30)
         While (Directory.GetFileSystemEntries(root).Length > 0 OrElse Not f.IsDisposed) AndAlso Date.Now < deadline
             Application.DoEvents()
