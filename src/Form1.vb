@@ -150,8 +150,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' A path with no extension is only tested as a folder, and one with an extension only as a
-    ''' file. Anything else returns 0 and is skipped. After an exception the default 0 is returned.
+    ''' Returns 1 for a folder and 2 for a file, whether or not the name has an extension. Anything
+    ''' else returns 0 and is skipped. After an exception the default 0 is returned.
     ''' </summary>
     Private Function CheckFileorFolder(ByVal Path As String) As Short
         Try
@@ -162,6 +162,8 @@ Public Class Form1
                     Dim s As New DirectoryInfo(Path)
                     If s.Exists Then
                         Return 1 'フォルダ
+                    ElseIf File.Exists(Path) Then
+                        Return 2
                     Else
                         Return 0
                     End If
@@ -169,6 +171,8 @@ Public Class Form1
                     Dim d As New FileInfo(Path)
                     If d.Exists Then
                         Return 2 'ファイル
+                    ElseIf Directory.Exists(Path) Then
+                        Return 1
                     Else
                         Return 0
                     End If

@@ -4,7 +4,6 @@ Public Class ShredTests
     ' Found beside the tests: xunit's shadow copy lacks DustBox.exe.config.
     Private Shared ReadOnly Exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DustBox.exe")
 
-    ' The names hold no dot, since CheckFileorFolder tests a path with an extension only as a file.
     Private Shared Function NewTargets() As String
         Dim root As String = Path.Combine(Path.GetTempPath(), "dustbox" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(root, "dir", "sub"))
@@ -23,8 +22,11 @@ Public Class ShredTests
         Dim root As String = NewTargets()
         Dim link As String = Path.Combine(root, "link")
         Process.Start("ln", Path.Combine(root, "dir", "sub", "b.txt") & " " & link).WaitForExit()
+        ' A folder with a dot in its name and a file with none.
+        Directory.CreateDirectory(Path.Combine(root, "e.d"))
+        File.WriteAllText(Path.Combine(root, "f"), "secret")
 
-        Dim p As Process = StartDustBox(Path.Combine(root, "dir") & " " & Path.Combine(root, "c.txt") & " " & Path.Combine(root, "missing"))
+        Dim p As Process = StartDustBox(Path.Combine(root, "dir") & " " & Path.Combine(root, "c.txt") & " " & Path.Combine(root, "missing") & " " & Path.Combine(root, "e.d") & " " & Path.Combine(root, "f"))
         Assert.True(p.WaitForExit(60000))
 
         Assert.Equal({link}, Directory.GetFileSystemEntries(root))
