@@ -22,7 +22,7 @@ Public Class Form1
     Private DropPath As Collection
     Private DeleteFile As Collection
     Private DeleteFolder As Collection
-    Private Ti As Integer
+    Private StartTick As Integer
     Private ThreadDetect As Thread
     Private ThreadDelete As Thread
 
@@ -43,7 +43,7 @@ Public Class Form1
         Else
             ThreadDetect = New Thread(AddressOf Detect)
             ' Start time for the elapsed seconds traced at the end of Deletion.
-            Ti = Environment.TickCount
+            StartTick = Environment.TickCount
             With ThreadDetect
                 .Name = "ThreadDetect"
                 .Start()
@@ -92,7 +92,7 @@ Public Class Form1
                 DropPath = Nothing
             Else
                 ThreadDetect = New Thread(AddressOf Detect)
-                Ti = Environment.TickCount
+                StartTick = Environment.TickCount
                 With ThreadDetect
                     .Name = "ThreadDetect"
                     .Start()
@@ -229,8 +229,8 @@ Public Class Form1
                 fs = New FileStream(FilePath, FileMode.Open)
                 ' CInt throws for files over Integer.MaxValue bytes, and the catch then skips that
                 ' file.
-                Dim dms(CInt(fs.Length)) As Byte
-                fs.Write(dms, 0, dms.Length)
+                Dim zeros(CInt(fs.Length)) As Byte
+                fs.Write(zeros, 0, zeros.Length)
                 fs.Close()
 
                 Dim f As New FileInfo(FilePath)
@@ -280,7 +280,7 @@ Public Class Form1
         Next
 
         ' Fix truncates, so 2500 ms shows as 2.
-        Trace.WriteLine("処理時間　" & Fix((Environment.TickCount - Ti) / 1000).ToString)
+        Trace.WriteLine("処理時間　" & Fix((Environment.TickCount - StartTick) / 1000).ToString)
         ' Closed on the UI thread, which this thread does not wait for.
         BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
