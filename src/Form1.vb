@@ -155,12 +155,10 @@ Public Class Form1
     ''' </summary>
     Private Function CheckFileorFolder(ByVal Path As String) As Short
         Try
-            Dim Exten As String
-            Exten = IO.Path.GetExtension(Path)
-            Select Case Exten
+            Select Case IO.Path.GetExtension(Path)
                 Case ""
-                    Dim s As New DirectoryInfo(Path)
-                    If s.Exists Then
+                    Dim Dir As New DirectoryInfo(Path)
+                    If Dir.Exists Then
                         Return 1 'フォルダ
                     ElseIf File.Exists(Path) Then
                         Return 2
@@ -168,8 +166,8 @@ Public Class Form1
                         Return 0
                     End If
                 Case Else
-                    Dim d As New FileInfo(Path)
-                    If d.Exists Then
+                    Dim f As New FileInfo(Path)
+                    If f.Exists Then
                         Return 2 'ファイル
                     ElseIf Directory.Exists(Path) Then
                         Return 1
@@ -233,8 +231,7 @@ Public Class Form1
                 fs.Write(zeros, 0, zeros.Length)
                 fs.Close()
 
-                Dim f As New FileInfo(FilePath)
-                f.Delete()
+                File.Delete(FilePath)
                 ' The count is taken here, and the controls are changed on the UI thread without
                 ' waiting for it.
                 Dim t As String = i.ToString & "/" & DeleteFile.Count.ToString
