@@ -68,7 +68,6 @@ Public Class Form1
     Private Sub Form1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragEnter
         ' While a run goes on, its collections and threads stay as they are and nothing can be dropped.
         If Not DropPath Is Nothing Then Exit Sub
-        DropPath = Nothing
         DeleteFile = Nothing
         DeleteFolder = Nothing
         ' The effect stays None unless file paths are dragged, so other data cannot be dropped.
