@@ -231,15 +231,7 @@ Public Class Form1
                 fs.Close()
 
                 File.Delete(FilePath)
-                ' The count is taken here, and the controls are changed on the UI thread without
-                ' waiting for it.
-                Dim t As String = i.ToString & "/" & DeleteFile.Count.ToString
-                BeginInvoke(New MethodInvoker(Sub()
-                    Label4.Text = t
-                    With Progress1
-                        .Value += 1
-                    End With
-                End Sub))
+                ShowCount(Label4, i.ToString & "/" & DeleteFile.Count.ToString)
                 i += 1
             Catch ex As Exception
                 Trace.WriteLine("DeleteFile Error " & ex.Message)
@@ -258,13 +250,7 @@ Public Class Form1
                 ' Delete(True) on a parent already removed its children, so Exists skips them
                 ' while the count and bar still advance.
                 If d.Exists Then d.Delete(True)
-                Dim t As String = i.ToString & "/" & DeleteFolder.Count.ToString
-                BeginInvoke(New MethodInvoker(Sub()
-                    Label3.Text = t
-                    With Progress1
-                        .Value += 1
-                    End With
-                End Sub))
+                ShowCount(Label3, i.ToString & "/" & DeleteFolder.Count.ToString)
                 i += 1
             Catch ex As Exception
                 MessageBox.Show("フォルダ削除エラー " & ex.Message, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -279,5 +265,18 @@ Public Class Form1
         Trace.WriteLine("処理時間　" & Fix((Environment.TickCount - StartTick) / 1000).ToString)
         ' Closed on the UI thread, which this thread does not wait for.
         BeginInvoke(New MethodInvoker(AddressOf Close))
+    End Sub
+
+    ''' <summary>
+    ''' The count is taken on the calling thread, and the label and the bar are changed on the UI
+    ''' thread without waiting for it.
+    ''' </summary>
+    Private Sub ShowCount(ByVal Counter As Label, ByVal Count As String)
+        BeginInvoke(New MethodInvoker(Sub()
+            Counter.Text = Count
+            With Progress1
+                .Value += 1
+            End With
+        End Sub))
     End Sub
 End Class
